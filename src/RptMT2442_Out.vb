@@ -642,7 +642,7 @@ Public Class RptMT2442_Out
         i = 1
         If gudtラジオボックス項目Data(i).mintFlag = 1 Then
             Me.lbl12.Visible = True
-            Select Case gintRbn2_Type
+            Select Case gintRbn1_Type
                 Case 1
                     Me.lbl12.Text = gudtラジオボックス項目Data(i).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(i).mstrchkNm1
                 Case 2
@@ -825,7 +825,7 @@ Public Class RptMT2442_Out
 
                                 dtbTitle.Rows.Add(rowTitle)
                             End If
-                            If .mintFlag = 10 Or .mintFlag = 10 Then
+                            If .mintFlag = 10 Or .mintFlag = 11 Then
                                 intJ = intJ + 1
                                 rowTitle = dtbTitle.NewRow
 
