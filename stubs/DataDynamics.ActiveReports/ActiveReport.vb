@@ -5,7 +5,6 @@
 
 Public Enum SummaryRunning
     None
-    Group
     All
 End Enum
 
