@@ -288,7 +288,7 @@ Public Class RptMT2442_Out
         ' The progress maximum is the row count. FetchData reports progress after each row.
         gcntFP.mcntFPintPbar(0) = mintDitailMax
     End Sub
-    Private Sub RptMT2442_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptMT2442_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         Dim intLoopCnt As Integer
         Dim intCntMax As Integer
