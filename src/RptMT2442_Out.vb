@@ -46,7 +46,6 @@ Public Class RptMT2442_Out
     Private Sub subＳＵＢ１計ﾃﾞｰﾀ設定()
 
         Dim y, z, a, b, c, d As Decimal
-        Dim rtn As Integer
 
         ''回転数
         y = txtSUB_URIALL_DKEI.Text
@@ -98,7 +97,6 @@ Public Class RptMT2442_Out
     Private Sub sub品番計ﾃﾞｰﾀ設定()
 
         Dim y, z, a, b, c, d As Decimal
-        Dim rtn As Integer
 
         ''回転数
         y = txtHINBAN_URIALL_DKEI.Text
@@ -139,7 +137,6 @@ Public Class RptMT2442_Out
     Private Sub subメーカー計ﾃﾞｰﾀ設定()
 
         Dim y, z, a, b, c, d As Decimal
-        Dim rtn As Integer
 
         ''回転数
         y = txtDBNRI_URIALL_DKEI.Text
@@ -180,7 +177,6 @@ Public Class RptMT2442_Out
     Private Sub sub店舗計ﾃﾞｰﾀ設定()
 
         Dim y, z, a, b, c, d As Decimal
-        Dim rtn As Integer
 
         ''回転数
         y = txtTENPO_URIALL_DKEI.Text
@@ -289,24 +285,6 @@ Public Class RptMT2442_Out
         gcntFP.mcntFPintPbar(0) = mintDitailMax
     End Sub
     Private Sub RptMT2442_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-
-        Dim intLoopCnt As Integer
-        Dim intCntMax As Integer
-        Dim intPoint As Integer
-
-        Dim strKey As String
-        Dim j As Integer
-
-        intLoopCnt = 0
-        intCntMax = 0
-        intPoint = 0
-
-        intCntMax = gdtbMain.Columns.Count()
-        intLoopCnt = 0
-        intPoint = 0
-
-        j = 0
-
 
         ' All rows are handed out, so end the report. With an empty table the first call ends it,
         ' and no detail row is printed.
@@ -464,7 +442,6 @@ Public Class RptMT2442_Out
 
         ' e1 holds the average stock, since e is already the event argument.
         Dim y, z, a, b, c, d, e1 As Decimal
-        Dim rtn As Integer
 
         ''回転数
         y = txtURIALL_DKEI.Text
@@ -567,7 +544,6 @@ Public Class RptMT2442_Out
         Dim dtvTitle As DataView
         Dim dtrView As DataRowView
         Dim dtbTileSort As DataTable
-        Dim dtrTile2 As DataRow
         Dim objEnum As IEnumerator
 
         strSort = " POSY "
@@ -801,7 +777,6 @@ Public Class RptMT2442_Out
     Private Sub Sub検索条件格納(ByRef dtbTitle As DataTable, ByRef intJ As Integer)
         Dim i As Integer
         Dim rowTitle As DataRow
-        Dim strName As String
 
         For i = 1 To 23
             With gFrmプリント範囲
