@@ -45,50 +45,50 @@ Public Class RptMT2442_Out
     ''' </summary>
     Private Sub subＳＵＢ１計ﾃﾞｰﾀ設定()
 
-        Dim y, z, a, b, c, d As Decimal
+        Dim decSalesCost, decSalesPrice, decOpenStock, decCloseStock, decSales, decAvgStock As Decimal
 
         ''回転数
-        y = txtSUB_URIALL_DKEI.Text
-        z = txtSUB_URIALL_UKEI.Text
+        decSalesCost = txtSUB_URIALL_DKEI.Text
+        decSalesPrice = txtSUB_URIALL_UKEI.Text
 
         ' Example: cost 600 and sales 1,000 give profit 400 and margin 40.00%. The percent format
         ' multiplies by 100.
-        txtSUB_SORI.Text = Format(z - y, "####,###,##0")
+        txtSUB_SORI.Text = Format(decSalesPrice - decSalesCost, "####,###,##0")
         ' Blank when either figure is below 1, which also keeps a zero sales figure out of the
         ' division. Profit is still printed in that case.
-        If y < 1 Or z < 1 Then
+        If decSalesCost < 1 Or decSalesPrice < 1 Then
             txtSUB_SORIRITU.Text = ""
         Else
-            txtSUB_SORIRITU.Text = Format((z - y) / z, "##0.00%")
+            txtSUB_SORIRITU.Text = Format((decSalesPrice - decSalesCost) / decSalesPrice, "##0.00%")
         End If
 
         ' "1" uses selling-price columns (UKEI), "2" cost columns (DKEI) and "3" quantities
         ' (KOSU). The same choice sets the (売)/(原)/(数) suffix on the turnover heading. Any other
-        ' value leaves a, b and c at 0, so turnover prints blank.
+        ' value leaves the stock and sales figures at 0, so turnover prints blank.
         Select Case gintRbn3_Type
             Case "1"
 
-                a = txtSUB_SZAI_TA_UKEI.Text
-                b = txtSUB_EZAI_TY_UKEI.Text
-                c = txtSUB_URIALL_UKEI.Text
+                decOpenStock = txtSUB_SZAI_TA_UKEI.Text
+                decCloseStock = txtSUB_EZAI_TY_UKEI.Text
+                decSales = txtSUB_URIALL_UKEI.Text
             Case "2"
-                a = txtSUB_SZAI_TA_DKEI.Text
-                b = txtSUB_EZAI_TY_DKEI.Text
-                c = txtSUB_URIALL_DKEI.Text
+                decOpenStock = txtSUB_SZAI_TA_DKEI.Text
+                decCloseStock = txtSUB_EZAI_TY_DKEI.Text
+                decSales = txtSUB_URIALL_DKEI.Text
             Case "3"
-                a = txtSUB_SZAI_TA_KOSU.Text
-                b = txtSUB_EZAI_TY_KOSU.Text
-                c = txtSUB_URIALL_KOSU.Text
+                decOpenStock = txtSUB_SZAI_TA_KOSU.Text
+                decCloseStock = txtSUB_EZAI_TY_KOSU.Text
+                decSales = txtSUB_URIALL_KOSU.Text
         End Select
         ' Average stock: opening 1,000 and closing 3,000 give 2,000. Sales of 4,000 then give a
         ' turnover of 2.00.
-        d = (a + b) / 2
+        decAvgStock = (decOpenStock + decCloseStock) / 2
         ' Blank when average stock or sales is below 1, so there is no division by zero and no
         ' huge ratio from near-empty stock.
-        If d < 1 Or c < 1 Then
+        If decAvgStock < 1 Or decSales < 1 Then
             txtKAITEN_S.Text = ""
         Else
-            txtKAITEN_S.Text = Format(c / d, "#0.00")
+            txtKAITEN_S.Text = Format(decSales / decAvgStock, "#0.00")
         End If
     End Sub
     ''' <summary>
@@ -96,39 +96,39 @@ Public Class RptMT2442_Out
     ''' </summary>
     Private Sub sub品番計ﾃﾞｰﾀ設定()
 
-        Dim y, z, a, b, c, d As Decimal
+        Dim decSalesCost, decSalesPrice, decOpenStock, decCloseStock, decSales, decAvgStock As Decimal
 
         ''回転数
-        y = txtHINBAN_URIALL_DKEI.Text
-        z = txtHINBAN_URIALL_UKEI.Text
+        decSalesCost = txtHINBAN_URIALL_DKEI.Text
+        decSalesPrice = txtHINBAN_URIALL_UKEI.Text
 
-        txtHINBAN_SORI.Text = Format(z - y, "####,###,##0")
-        If y < 1 Or z < 1 Then
+        txtHINBAN_SORI.Text = Format(decSalesPrice - decSalesCost, "####,###,##0")
+        If decSalesCost < 1 Or decSalesPrice < 1 Then
             txtHINBAN_SORIRITU.Text = ""
         Else
-            txtHINBAN_SORIRITU.Text = Format((z - y) / z, "##0.00%")
+            txtHINBAN_SORIRITU.Text = Format((decSalesPrice - decSalesCost) / decSalesPrice, "##0.00%")
         End If
 
         Select Case gintRbn3_Type
             Case "1"
 
-                a = txtHINBAN_SZAI_TA_UKEI.Text
-                b = txtHINBAN_EZAI_TY_UKEI.Text
-                c = txtHINBAN_URIALL_UKEI.Text
+                decOpenStock = txtHINBAN_SZAI_TA_UKEI.Text
+                decCloseStock = txtHINBAN_EZAI_TY_UKEI.Text
+                decSales = txtHINBAN_URIALL_UKEI.Text
             Case "2"
-                a = txtHINBAN_SZAI_TA_DKEI.Text
-                b = txtHINBAN_EZAI_TY_DKEI.Text
-                c = txtHINBAN_URIALL_DKEI.Text
+                decOpenStock = txtHINBAN_SZAI_TA_DKEI.Text
+                decCloseStock = txtHINBAN_EZAI_TY_DKEI.Text
+                decSales = txtHINBAN_URIALL_DKEI.Text
             Case "3"
-                a = txtHINBAN_SZAI_TA_KOSU.Text
-                b = txtHINBAN_EZAI_TY_KOSU.Text
-                c = txtHINBAN_URIALL_KOSU.Text
+                decOpenStock = txtHINBAN_SZAI_TA_KOSU.Text
+                decCloseStock = txtHINBAN_EZAI_TY_KOSU.Text
+                decSales = txtHINBAN_URIALL_KOSU.Text
         End Select
-        d = (a + b) / 2
-        If d < 1 Or c < 1 Then
+        decAvgStock = (decOpenStock + decCloseStock) / 2
+        If decAvgStock < 1 Or decSales < 1 Then
             txtKAITEN_H.Text = ""
         Else
-            txtKAITEN_H.Text = Format(c / d, "#0.00")
+            txtKAITEN_H.Text = Format(decSales / decAvgStock, "#0.00")
         End If
     End Sub
     ''' <summary>
@@ -136,39 +136,39 @@ Public Class RptMT2442_Out
     ''' </summary>
     Private Sub subメーカー計ﾃﾞｰﾀ設定()
 
-        Dim y, z, a, b, c, d As Decimal
+        Dim decSalesCost, decSalesPrice, decOpenStock, decCloseStock, decSales, decAvgStock As Decimal
 
         ''回転数
-        y = txtDBNRI_URIALL_DKEI.Text
-        z = txtDBNRI_URIALL_UKEI.Text
+        decSalesCost = txtDBNRI_URIALL_DKEI.Text
+        decSalesPrice = txtDBNRI_URIALL_UKEI.Text
 
-        txtDBNRI_SORI.Text = Format(z - y, "####,###,##0")
+        txtDBNRI_SORI.Text = Format(decSalesPrice - decSalesCost, "####,###,##0")
 
-        If y < 1 Or z < 1 Then
+        If decSalesCost < 1 Or decSalesPrice < 1 Then
             txtDBNRI_SORIRITU.Text = ""
         Else
-            txtDBNRI_SORIRITU.Text = Format((z - y) / z, "##0.00%")
+            txtDBNRI_SORIRITU.Text = Format((decSalesPrice - decSalesCost) / decSalesPrice, "##0.00%")
         End If
 
         Select Case gintRbn3_Type
             Case "1"
-                a = txtDBNRI_SZAI_TA_UKEI.Text
-                b = txtDBNRI_EZAI_TY_UKEI.Text
-                c = txtDBNRI_URIALL_UKEI.Text
+                decOpenStock = txtDBNRI_SZAI_TA_UKEI.Text
+                decCloseStock = txtDBNRI_EZAI_TY_UKEI.Text
+                decSales = txtDBNRI_URIALL_UKEI.Text
             Case "2"
-                a = txtDBNRI_SZAI_TA_DKEI.Text
-                b = txtDBNRI_EZAI_TY_DKEI.Text
-                c = txtDBNRI_URIALL_DKEI.Text
+                decOpenStock = txtDBNRI_SZAI_TA_DKEI.Text
+                decCloseStock = txtDBNRI_EZAI_TY_DKEI.Text
+                decSales = txtDBNRI_URIALL_DKEI.Text
             Case "3"
-                a = txtDBNRI_SZAI_TA_KOSU.Text
-                b = txtDBNRI_EZAI_TY_KOSU.Text
-                c = txtDBNRI_URIALL_KOSU.Text
+                decOpenStock = txtDBNRI_SZAI_TA_KOSU.Text
+                decCloseStock = txtDBNRI_EZAI_TY_KOSU.Text
+                decSales = txtDBNRI_URIALL_KOSU.Text
         End Select
-        d = (a + b) / 2
-        If d < 1 Or c < 1 Then
+        decAvgStock = (decOpenStock + decCloseStock) / 2
+        If decAvgStock < 1 Or decSales < 1 Then
             txtKAITEN_M.Text = ""
         Else
-            txtKAITEN_M.Text = Format(c / d, "#0.00")
+            txtKAITEN_M.Text = Format(decSales / decAvgStock, "#0.00")
         End If
     End Sub
     ''' <summary>
@@ -176,17 +176,17 @@ Public Class RptMT2442_Out
     ''' </summary>
     Private Sub sub店舗計ﾃﾞｰﾀ設定()
 
-        Dim y, z, a, b, c, d As Decimal
+        Dim decSalesCost, decSalesPrice As Decimal
 
         ''回転数
-        y = txtTENPO_URIALL_DKEI.Text
-        z = txtTENPO_URIALL_UKEI.Text
+        decSalesCost = txtTENPO_URIALL_DKEI.Text
+        decSalesPrice = txtTENPO_URIALL_UKEI.Text
 
-        txtTENPO_SORI.Text = Format(z - y, "####,###,##0")
-        If y < 1 Or z < 1 Then
+        txtTENPO_SORI.Text = Format(decSalesPrice - decSalesCost, "####,###,##0")
+        If decSalesCost < 1 Or decSalesPrice < 1 Then
             txtTENPO_SORIRITU.Text = ""
         Else
-            txtTENPO_SORIRITU.Text = Format((z - y) / z, "##0.00%")
+            txtTENPO_SORIRITU.Text = Format((decSalesPrice - decSalesCost) / decSalesPrice, "##0.00%")
         End If
 
     End Sub
@@ -440,40 +440,39 @@ Public Class RptMT2442_Out
 
         i = i + 1
 
-        ' e1 holds the average stock, since e is already the event argument.
-        Dim y, z, a, b, c, d, e1 As Decimal
+        Dim decSalesCost, decSalesPrice, decOpenStock, decCloseStock, decSales, decAvgStock As Decimal
 
         ''回転数
-        y = txtURIALL_DKEI.Text
-        z = txtURIALL_UKEI.Text
+        decSalesCost = txtURIALL_DKEI.Text
+        decSalesPrice = txtURIALL_UKEI.Text
 
-        txtSORI.Text = Format(z - y, "####,###,##0")
-        If y < 1 Or z < 1 Then
+        txtSORI.Text = Format(decSalesPrice - decSalesCost, "####,###,##0")
+        If decSalesCost < 1 Or decSalesPrice < 1 Then
             txtSORIRITU.Text = ""
         Else
-            txtSORIRITU.Text = Format((z - y) / z, "##0.00%")
+            txtSORIRITU.Text = Format((decSalesPrice - decSalesCost) / decSalesPrice, "##0.00%")
         End If
 
         Select Case gintRbn3_Type
             Case "1"
 
-                a = txtSZAI_TA_UKEI.Text
-                b = txtEZAI_TY_UKEI.Text
-                c = txtURIALL_UKEI.Text
+                decOpenStock = txtSZAI_TA_UKEI.Text
+                decCloseStock = txtEZAI_TY_UKEI.Text
+                decSales = txtURIALL_UKEI.Text
             Case "2"
-                a = txtSZAI_TA_DKEI.Text
-                b = txtEZAI_TY_DKEI.Text
-                c = txtURIALL_DKEI.Text
+                decOpenStock = txtSZAI_TA_DKEI.Text
+                decCloseStock = txtEZAI_TY_DKEI.Text
+                decSales = txtURIALL_DKEI.Text
             Case "3"
-                a = txtSZAI_TA_KOSU.Text
-                b = txtEZAI_TY_KOSU.Text
-                c = txtURIALL_KOSU.Text
+                decOpenStock = txtSZAI_TA_KOSU.Text
+                decCloseStock = txtEZAI_TY_KOSU.Text
+                decSales = txtURIALL_KOSU.Text
         End Select
-        e1 = (a + b) / 2
-        If e1 < 1 Or c < 1 Then
+        decAvgStock = (decOpenStock + decCloseStock) / 2
+        If decAvgStock < 1 Or decSales < 1 Then
             txtKAITEN.Text = ""
         Else
-            txtKAITEN.Text = Format(c / e1, "#0.00")
+            txtKAITEN.Text = Format(decSales / decAvgStock, "#0.00")
         End If
 
     End Sub
