@@ -17,7 +17,7 @@ Public Class RptMT2442_Out
     ''' <summary>
     ''' Row counter for alternating detail shading, reset by the group footers.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintShadeRow As Integer = 1
     Dim mintGyo As Integer
     Dim mintDataMax As Integer
     ''' <summary>
@@ -260,7 +260,7 @@ Public Class RptMT2442_Out
         Field = Me.Fields.Add("NYU_UKEI")
 
         ' Start at 1 so the first detail row of the report is white.
-        i = 1
+        mintShadeRow = 1
 
         mintPage = 0
         mintGyo = 0
@@ -430,15 +430,15 @@ Public Class RptMT2442_Out
                               & "\(品番：" & lblD_Hinban.Text & ")")
 
 
-        ' After a SUB1, item or maker footer i is 0, so the next group's first row is shaded.
-        ' After a store footer it is 1, and the first row is white.
-        If i Mod 2 = 0 Then
+        ' After a SUB1, item or maker footer mintShadeRow is 0, so the next group's first row is
+        ' shaded. After a store footer it is 1, and the first row is white.
+        If mintShadeRow Mod 2 = 0 Then
             Me.Detail.BackColor = Color.WhiteSmoke
         Else
             Me.Detail.BackColor = Color.White
         End If
 
-        i = i + 1
+        mintShadeRow = mintShadeRow + 1
 
         Dim decSalesCost, decSalesPrice, decOpenStock, decCloseStock, decSales, decAvgStock As Decimal
 
@@ -498,7 +498,7 @@ Public Class RptMT2442_Out
                 Call subＳＵＢ１計ﾃﾞｰﾀ設定()
         End Select
         ' Restart shading for the next group.
-        i = 0
+        mintShadeRow = 0
     End Sub
 
     Private Sub GrpFHINBAN_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFHINBAN.Format
@@ -508,7 +508,7 @@ Public Class RptMT2442_Out
         lblHH_MAKER_CD.Text = lblH_Maker_CD.Text
 
         Call sub品番計ﾃﾞｰﾀ設定()
-        i = 0
+        mintShadeRow = 0
     End Sub
     Private Sub GrpFMAKER_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFMAKER.Format
         lblHH_TENPO_NM.Text = lblM_Tenpo_NM.Text
@@ -517,7 +517,7 @@ Public Class RptMT2442_Out
         lblHH_MAKER_CD.Text = lblM_Maker_CD.Text
 
         Call subメーカー計ﾃﾞｰﾀ設定()
-        i = 0
+        mintShadeRow = 0
     End Sub
     Private Sub GrpFTENPO_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFTENPO.Format
         lblHH_TENPO_NM.Text = lblT_Tenpo_NM.Text
@@ -527,7 +527,7 @@ Public Class RptMT2442_Out
 
         Call sub店舗計ﾃﾞｰﾀ設定()
         ' Set to 1, not 0, so a new store starts with a white row.
-        i = 1
+        mintShadeRow = 1
     End Sub
 
     ''' <summary>
