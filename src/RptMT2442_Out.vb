@@ -25,7 +25,7 @@ Public Class RptMT2442_Out
     ''' print before New is called. Rows added afterwards are never fetched, and the progress
     ''' maximum set in DataInitialize would not count them.
     ''' </summary>
-    Dim mintDitailMax As Integer = gdtbMain.Rows.Count
+    Dim mintDetailMax As Integer = gdtbMain.Rows.Count
     Dim mintMaxPage As Integer
     Dim mintPage As Integer
 
@@ -282,13 +282,13 @@ Public Class RptMT2442_Out
         Me.Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
 
         ' The progress maximum is the row count. FetchData reports progress after each row.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
     End Sub
     Private Sub RptMT2442_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         ' All rows are handed out, so end the report. With an empty table the first call ends it,
         ' and no detail row is printed.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -535,30 +535,30 @@ Public Class RptMT2442_Out
     ''' POSY and shows up to ten, then sets the option labels and column headings.
     ''' </summary>
     Private Sub sub検索条件設定処理()
-        Dim dtbTile As DataTable
-        dtbTile = New DataTable
+        Dim dtbTitle As DataTable
+        dtbTitle = New DataTable
 
         Dim intmaxidx As Integer
         Dim strSort As String
         Dim dtvTitle As DataView
         Dim dtrView As DataRowView
-        Dim dtbTileSort As DataTable
+        Dim dtbTitleSort As DataTable
         Dim objEnum As IEnumerator
 
         strSort = " POSY "
 
         ''ヘッダＴＢＬ初期化処理
-        Call subdtbTilet_New_Set(dtbTile)
+        Call subdtbTitle_New_Set(dtbTitle)
 
         ' Incremented for each row added, so it ends as the last row index. -1 means no
         ' conditions, and the display loop then runs zero times.
         intmaxidx = -1
-        Call Sub検索条件格納(dtbTile, intmaxidx)
+        Call Sub検索条件格納(dtbTitle, intmaxidx)
 
-        dtvTitle = dtbTile.DefaultView
+        dtvTitle = dtbTitle.DefaultView
         ' Clone copies only the columns. Rows are then imported in view order, so the row index
         ' follows POSY, and Sub検索条件設定 reads the rows by that index.
-        dtbTileSort = dtbTile.Clone
+        dtbTitleSort = dtbTitle.Clone
         dtvTitle.Sort = strSort
 
         ' The enumerator is disposed in Finally, whether or not an import throws.
@@ -568,7 +568,7 @@ Public Class RptMT2442_Out
             '反復処理
             Do While objEnum.MoveNext
                 dtrView = CType(objEnum.Current, DataRowView)
-                dtbTileSort.ImportRow(dtrView.Row)
+                dtbTitleSort.ImportRow(dtrView.Row)
             Loop
         Finally
             ' 破棄可能な場合、オブジェクトを破棄する
@@ -577,13 +577,13 @@ Public Class RptMT2442_Out
             End If
         End Try
 
-        ' Empties the unsorted table. From here dtbTile refers to the sorted copy.
-        dtbTile.Clear()
-        dtbTile = dtbTileSort
+        ' Empties the unsorted table. From here dtbTitle refers to the sorted copy.
+        dtbTitle.Clear()
+        dtbTitle = dtbTitleSort
 
-        Call Sub検索条件設定(dtbTile, intmaxidx)
+        Call Sub検索条件設定(dtbTitle, intmaxidx)
 
-        dtbTile = Nothing
+        dtbTitle = Nothing
 
 
         Dim i As Integer
@@ -749,7 +749,7 @@ Public Class RptMT2442_Out
     ''' Adds the columns to the table passed in. Calling it on a table that already has them would
     ''' fail on duplicate names, so it runs once on a new table.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         dtbtitle.Clear()
         dtbtitle.Columns.Add("NAME", GetType(String)) ''見出し（項目名）
